@@ -275,6 +275,8 @@ Partial Public Class frmMain
                 Case MsgBoxResult.No
                     rtbMain.Text = newFileSource
                     usc = False
+                    currentfile = ""
+                    StatusBar.Text = "UnSaved - New File"
                 Case MsgBoxResult.Yes
                     If Not currentfile = "" Then
                         saveFile(currentfile)
