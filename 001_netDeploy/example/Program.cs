@@ -34,9 +34,9 @@ class Program
         Console.WriteLine("Culture:     " + info.GetAsmCultureInfo(file));
         Console.WriteLine("Full name:   " + info.GetAsmFullName(file));
         Console.WriteLine("Key token:   " + string.Concat(Array.ConvertAll(info.GetAsmKeyToken(file), b => ((byte)b).ToString("x2"))));
-        Console.WriteLine("CLR version: " + info.GetRecommendCLRVersion(file, coreFiles));
         Print("Modules:", info.GetAsmModules(file));
         Print("References:", info.GetDependentAsm(file, true));
+        Console.WriteLine("CLR version: " + info.GetRecommendCLRVersion(file, coreFiles));
         Print("Files to deploy:", info.GetDependentFiles(file, coreFiles));
         return 0;
     }
