@@ -81,7 +81,11 @@ Partial Public Class frmMain
     Private Sub frmMain_Close(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         If usc = True Then
             If MsgBox("Save recent changes?", MsgBoxStyle.YesNo, "Save Changes?") = MsgBoxResult.Yes Then
-                Me.saveFile(currentfile)
+                If currentfile = "" Then
+                    mnuSaveAs_Click(sender, e)
+                Else
+                    Me.saveFile(currentfile)
+                End If
             End If
         End If
 

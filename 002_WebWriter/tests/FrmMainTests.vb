@@ -36,6 +36,26 @@ Public Class FrmMainTests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.tabctrlMain, New Object() {EventArgs.Empty})
     End Sub
 
+    ' Runs the step and clicks, in order, the named buttons of the modal dialogs that it opens.
+    Private Shared Sub Answering(ByVal stepToRun As Action, ByVal ParamArray buttons As String())
+        Dim index = 0
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog As Form In Application.OpenForms
+                                           For Each button In dialog.Controls.OfType(Of Button)()
+                                               If dialog.Modal AndAlso index < buttons.Length AndAlso button.Text = buttons(index) Then
+                                                   index += 1
+                                                   button.PerformClick()
+                                                   Return
+                                               End If
+                                           Next
+                                       Next
+                                   End Sub
+            timer.Start()
+            stepToRun()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub StartsWithTemplateUnsaved()
         Dim form = Open()
@@ -79,6 +99,19 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
+    Public Sub NewDiscardingEditsForgetsFile()
+        Dim page = Path.Combine(Folder, "page.htm")
+        Dim form = Open(page)
+        form.rtbMain.AppendText("<P>Edited</P>")
+        Answering(AddressOf form.mnuNew.PerformClick, "No")
+        Assert.Contains("<TITLE>My Webpage</TITLE>", form.rtbMain.Text)
+        Assert.Equal("UnSaved - New File", form.StatusBar.Text)
+        form.mnuSave.PerformClick()
+        Assert.False(File.Exists(page))
+        Shut(form)
+    End Sub
+
+    <Fact>
     Public Sub PreviewShowsNewSavedAndEditedPages()
         Dim form = Open()
         Dim copy = AppDomain.CurrentDomain.BaseDirectory & "predat.ww"
@@ -109,6 +142,18 @@ Public Class FrmMainTests
         form.Close()
         Assert.False(File.Exists(Path.Combine(Folder, "predat.ww")))
         Assert.True(File.Exists(page))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingNewPageSavesWhereAsked()
+        Dim page = Path.Combine(Folder, "new.htm")
+        Dim form = Open()
+        ' The name that the save dialog offers.
+        Field(form, "FileName").SetValue(form, page)
+        form.rtbMain.AppendText("<P>New</P>")
+        Dim text = form.rtbMain.Text
+        Answering(AddressOf form.Close, "Yes", "Save")
+        Assert.Equal(text, File.ReadAllText(page))
     End Sub
 
     <Fact>

@@ -19,11 +19,11 @@ namespace InstallVSTool
 		/// <param name="AssemblyFile">The full path to the assembly file</param>
 		private void CheckToolBoxItem(EnvDTE.ToolBoxTab tab, string fullTypeName, string AssemblyFile)
 		{
-			// The toolbox shows short names while fullTypeName carries the namespace, so items are
-			// matched by suffix. Any item whose name ends fullTypeName counts as already present.
+			// The toolbox shows short names while fullTypeName carries the namespace, so an item
+			// counts as already present when its name is fullTypeName or its last dotted part.
 			foreach(EnvDTE.ToolBoxItem item in tab.ToolBoxItems) 
 			{
-				if (fullTypeName.EndsWith(item.Name))
+				if (fullTypeName == item.Name || fullTypeName.EndsWith("." + item.Name))
 				{
 					return;
 				}
@@ -161,9 +161,9 @@ namespace InstallVSTool
 
 					foreach (EnvDTE.ToolBoxItem item in oTab.ToolBoxItems)
 					{
-						// The same suffix match as CheckToolBoxItem is used, and only the first
+						// The same name match as CheckToolBoxItem is used, and only the first
 						// matching item is deleted.
-						if (ComponentName.EndsWith(item.Name))
+						if (ComponentName == item.Name || ComponentName.EndsWith("." + item.Name))
 						{
 							item.Delete();
 							break;
