@@ -57,7 +57,7 @@ namespace InstallVSTool
 				if (prop != null)
 				{
 					EnvDTE.ToolBoxTabs rstabs = ((EnvDTE.ToolBox) prop).ToolBoxTabs;
-					Assembly MyAssembly = Assembly.LoadFrom(AssemblyFile);;
+					Assembly MyAssembly = Assembly.LoadFrom(AssemblyFile);
 
 				    Type[] asmTypes = MyAssembly.GetTypes();
 					foreach (Type type in asmTypes) 

@@ -25,9 +25,9 @@ namespace netDeploy
 		{ 
 			// LoadFrom loads the file into the current AppDomain, where it stays until the domain
 			// unloads. Every method here loads the assembly again by path.
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 
-			return asm.GetName().Version.ToString();;
+			return asm.GetName().Version.ToString();
 		}
 
 		/// <summary>
@@ -41,7 +41,7 @@ namespace netDeploy
 			Object[] value = new Object[0];
 
 			// Unsigned assemblies have no key token, so the method returns a zero-length array.
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 			AssemblyName asmName = asm.GetName();
 			byte[] keytoken = asmName.GetPublicKeyToken();
 			if (keytoken != null)
@@ -66,9 +66,9 @@ namespace netDeploy
 		/// <remarks><b>culture-neutral</b> if there is no assciated with the assembly.</remarks>
 		public string GetAsmCultureInfo(string AssemblyFile)
 		{ 
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 
-			return asm.GetName().CultureInfo.ToString();;
+			return asm.GetName().CultureInfo.ToString();
 		}
 
 		/// <summary>
@@ -78,7 +78,7 @@ namespace netDeploy
 		/// <returns>The name of the assembly.</returns>
 		public string GetAsmName(string AssemblyFile)
 		{ 
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 
 			return asm.GetName().Name;
 		}
@@ -90,7 +90,7 @@ namespace netDeploy
 		///  <returns>The display name of the specified assembly.<br></br>This is typically the same as the value returned by the AssemblyName.ToString() method.</returns>
 		public string GetAsmFullName(string AssemblyFile)
 		{ 
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 
 			return asm.FullName;
 		}
@@ -102,7 +102,7 @@ namespace netDeploy
 		/// <returns>Collection of the any assembly's modules, including the manifest module.</returns>
 		public Object[] GetAsmModules(string AssemblyFile)
 		{ 
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 
 			// Passing true includes resource modules, and each entry is the module's full file
 			// path.
@@ -122,7 +122,7 @@ namespace netDeploy
 		///<returns>A slice of assembly names.</returns>
 		public Object[] GetDependentAsm(string AssemblyFile, bool GetFullName)
 		{
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 			AssemblyName[] asmNames = asm.GetReferencedAssemblies();
 			Object[] values = new Object[asmNames.Length];
 			for (int i = asmNames.GetLowerBound(0); i <= asmNames.GetUpperBound(0); i++)
@@ -131,7 +131,7 @@ namespace netDeploy
 				// name. If any reference cannot be found, the whole call throws.
 				if (!GetFullName)
 				{
-					Assembly asm1 = Assembly.Load(asmNames[i].FullName);;
+					Assembly asm1 = Assembly.Load(asmNames[i].FullName);
 					values[i] = asm1.Location;
 				}
 				else
@@ -190,7 +190,7 @@ namespace netDeploy
 		/// <param name="CoreFilesList">All .NET system library list.</param>
 		public string GetRecommendCLRVersion(string AssemblyFile, string CoreFilesList)
 		{
-			Assembly asm = Assembly.LoadFrom(AssemblyFile);;
+			Assembly asm = Assembly.LoadFrom(AssemblyFile);
 			AssemblyName[] asmNames = asm.GetReferencedAssemblies();
 
 			Version recommendCLRVersion = new Version("0.0.0.0");
