@@ -131,8 +131,7 @@ namespace netDeploy
 				// name. If any reference cannot be found, the whole call throws.
 				if (!GetFullName)
 				{
-					Assembly asm1 = Assembly.Load(asmNames[i].FullName);
-					values[i] = asm1.Location;
+					values[i] = Assembly.Load(asmNames[i].FullName).Location;
 				}
 				else
 				{
@@ -145,7 +144,7 @@ namespace netDeploy
 		/// <summary>
 		/// Tell whether the assembly is a .NET system library.
 		/// </summary>
-		/// <param name="AssemblyName">The full path to the assembly file</param>
+		/// <param name="AssemblyName">The simple name of the assembly</param>
 		/// <param name="CoreFilesList">All .NET system library list.</param>
         private bool ThisIsSystemAsm(string AssemblyName, string CoreFilesList)
 		{
@@ -287,7 +286,7 @@ namespace netDeploy
 			{
 				// Any load failure counts as "not an assembly", including a missing file or a
 				// native image. On success the assembly stays loaded.
-				Assembly asm = Assembly.LoadFrom(AssemblyFile);
+				Assembly.LoadFrom(AssemblyFile);
 			}
 			catch
 			{
