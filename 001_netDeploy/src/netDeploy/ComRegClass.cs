@@ -20,11 +20,11 @@ namespace netDeploy
 
 			// RegistrationServices writes the same registry entries that RegAsm does, but produces
 			// no type library.
-			IRegistrationServices oRegSrvs = new RegistrationServices() as IRegistrationServices;
+			IRegistrationServices oRegSrvs = new RegistrationServices();
 
-			// Zero is the None flag. SetCodeBase also records the file path, so COM can locate an
+			// SetCodeBase also records the file path, so COM can locate an
 			// assembly that is outside the GAC.
-			AssemblyRegistrationFlags assemblyFlags = 0;
+			AssemblyRegistrationFlags assemblyFlags = AssemblyRegistrationFlags.None;
 			if (SetCodeBase)
 				assemblyFlags = AssemblyRegistrationFlags.SetCodeBase;
 
@@ -45,7 +45,7 @@ namespace netDeploy
 		{
 			System.Reflection.Assembly oAssembly = Assembly.LoadFrom(AssemblyFileName);
 
-			IRegistrationServices oRegSrvs = new RegistrationServices()  as IRegistrationServices;
+			IRegistrationServices oRegSrvs = new RegistrationServices();
 		
 			// As with registration, false means there were no eligible types.
 			bool assembly_UnRegistered = oRegSrvs.UnregisterAssembly(oAssembly) ;
