@@ -43,20 +43,20 @@ namespace InstallVSTool
 
 			// The version-independent ProgID starts a new Visual Studio instance through COM. It
 			// is minimized at once.
-			Type oVSRPIAppType = Type.GetTypeFromProgID("VisualStudio.DTE");
-			EnvDTE.DTE vs = Activator.CreateInstance(oVSRPIAppType) as EnvDTE.DTE;
+			Type oVSAppType = Type.GetTypeFromProgID("VisualStudio.DTE");
+			EnvDTE.DTE vs = Activator.CreateInstance(oVSAppType) as EnvDTE.DTE;
 			vs.MainWindow.WindowState = EnvDTE.vsWindowState.vsWindowStateMinimize;
 
 			try
 			{
 				vs.ExecuteCommand("View.PropertiesWindow", System.String.Empty);
-			    // The window object found by this GUID is cast to EnvDTE.ToolBox below. A null
+			    // The toolbox window's object is cast to EnvDTE.ToolBox below. A null
 			    // object skips all work, and the method returns the empty list.
-			    object prop = vs.Windows.Item("{B1E99781-AB81-11D0-B683-00AA00A3EE26}").Object;
+			    object toolbox = vs.Windows.Item(EnvDTE.Constants.vsWindowKindToolbox).Object;
 			    
-				if (prop != null)
+				if (toolbox != null)
 				{
-					EnvDTE.ToolBoxTabs rstabs = ((EnvDTE.ToolBox) prop).ToolBoxTabs;
+					EnvDTE.ToolBoxTabs rstabs = ((EnvDTE.ToolBox) toolbox).ToolBoxTabs;
 					Assembly MyAssembly = Assembly.LoadFrom(AssemblyFile);
 
 				    Type[] asmTypes = MyAssembly.GetTypes();
@@ -135,17 +135,17 @@ namespace InstallVSTool
 		{
 			bool bValue = false;
 
-			Type oVSRPIAppType = Type.GetTypeFromProgID("VisualStudio.DTE");
-			EnvDTE.DTE vs = Activator.CreateInstance(oVSRPIAppType) as EnvDTE.DTE;
+			Type oVSAppType = Type.GetTypeFromProgID("VisualStudio.DTE");
+			EnvDTE.DTE vs = Activator.CreateInstance(oVSAppType) as EnvDTE.DTE;
 			vs.MainWindow.WindowState = EnvDTE.vsWindowState.vsWindowStateMinimize;
 
 			try
 			{
-				object prop = vs.Windows.Item("{B1E99781-AB81-11D0-B683-00AA00A3EE26}").Object;
+				object toolbox = vs.Windows.Item(EnvDTE.Constants.vsWindowKindToolbox).Object;
 			    
-				if (prop != null)
+				if (toolbox != null)
 				{
-					EnvDTE.ToolBoxTabs rstabs = ((EnvDTE.ToolBox) prop).ToolBoxTabs;
+					EnvDTE.ToolBoxTabs rstabs = ((EnvDTE.ToolBox) toolbox).ToolBoxTabs;
 					
 					EnvDTE.ToolBoxTab oTab = null;
 					foreach(EnvDTE.ToolBoxTab tab in rstabs) 
