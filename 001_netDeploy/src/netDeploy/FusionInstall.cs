@@ -59,7 +59,7 @@ namespace netDeploy
 		{
 			IAssemblyCache cache=null;
 			int hr;
-			uint usage;
+			uint disposition;
       
 			hr = CreateAssemblyCache(out cache, 0);
 			if (hr != 0)
@@ -68,7 +68,7 @@ namespace netDeploy
 			}
 
 			// The cache removes by display name, not by path. The disposition value is not used.
-			hr = cache.UninstallAssembly(0, assembly, System.IntPtr.Zero, out usage);
+			hr = cache.UninstallAssembly(0, assembly, System.IntPtr.Zero, out disposition);
 
 			return hr;
 		}
