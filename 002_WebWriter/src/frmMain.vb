@@ -349,7 +349,7 @@ Partial Public Class frmMain
         rtbMain.Undo()
     End Sub
 
-    Private Sub mnuWebite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWebsite.Click
+    Private Sub mnuWebsite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWebsite.Click
         System.Diagnostics.Process.Start("http://www.vendor.example/")
     End Sub
 
